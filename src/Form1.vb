@@ -41,6 +41,47 @@ Public Class Form1
     Dim myVersion As Integer = 0
     Dim DownloadUrl As String = "http://updates.example/proj/ano/"
 
+    Private Sub DownloadFileRequirements()
+        Try
+            'each line of requirements.txt: version|path, a path beginning with - is to be deleted
+            Dim theRequirements As String
+            Using newClient As New WebClient
+                theRequirements = newClient.DownloadString(DownloadUrl & "requirements.txt")
+            End Using
+            Dim newVersion As Integer = myVersion
+            For Each theLine As String In Split(Replace(theRequirements, vbCr, ""), vbLf)
+                Dim theParts() As String = Split(Trim(theLine), "|")
+                If UBound(theParts) = 1 AndAlso Val(theParts(0)) > myVersion Then
+                    If theParts(1).StartsWith("-") Then
+                        Me.SetFormProperty(, , , Mid(theParts(1), 2))
+                    Else
+                        Me.SetFormProperty(, , , , theParts(1))
+                    End If
+                    If Val(theParts(0)) > newVersion Then newVersion = Val(theParts(0))
+                End If
+            Next
+
+            Do Until LstDownload.Items.Count = 0
+                Dim thePath As String = LstDownload.Items(0)
+                Dim theDestination As String = Application.StartupPath & "\" & Replace(thePath, "/", "\")
+                makeDirectory(theDestination.Substring(0, InStrRev(theDestination, "\") - 1))
+                DownloadFile(DownloadUrl & thePath, theDestination)
+                Me.SetFormProperty(, , , , , True)
+            Loop
+            DeleteFiles()
+
+            If newVersion > myVersion Then
+                myVersion = newVersion
+                Me.SetFormProperty("Update complete! Your version is now: " & myVersion)
+            Else
+                Me.SetFormProperty("Your files are up to date.")
+            End If
+        Catch ex As Exception
+            Me.SetFormProperty("Update failed: " & ex.Message)
+        End Try
+        isUpdating = False
+    End Sub
+
     Private Sub DownloadFile(ByRef FileSource As String, ByRef FileDestination As String)
 
         'Estibalishing Connection
