@@ -39,7 +39,7 @@ Public Class Form1
     End Sub
 
     Dim myVersion As Integer = 0
-    Dim DownloadUrl As String = "http://updates.example/proj/ano/"
+    Dim DownloadUrl As String = "https://updates.example/proj/ano/"
 
     Private Sub DownloadFileRequirements()
         Try
@@ -93,27 +93,30 @@ Public Class Form1
         newFileRequest = WebRequest.Create(FileSource)
 
         newFileResponse = newFileRequest.GetResponse()
-        newFileStream = newFileResponse.GetResponseStream()
+        Using newFileResponse
+            newFileStream = newFileResponse.GetResponseStream()
 
-        'Download File
-        Me.SetFormProperty("Downloading " & Format((newFileResponse.ContentLength / 1024), "#0.00") & "KB", 0, newFileResponse.ContentLength)
-        Dim Counter As Integer = 0
+            'Download File
+            Me.SetFormProperty("Downloading " & Format((newFileResponse.ContentLength / 1024), "#0.00") & "KB", 0, Math.Max(newFileResponse.ContentLength, 0))
+            Dim Counter As Integer = 0
 
-        Dim CreatedFileStream As Stream = File.Create(FileDestination)
-        While (True)
-            Dim amount As Integer = newFileStream.Read(Bytes, 0, 1024)
+            Using CreatedFileStream As Stream = File.Create(FileDestination)
+                While (True)
+                    Dim amount As Integer = newFileStream.Read(Bytes, 0, 1024)
 
-            If amount <= 0 Then Exit While
-            CreatedFileStream.Write(Bytes, 0, amount)
-            Counter += 1024
+                    If amount <= 0 Then Exit While
+                    CreatedFileStream.Write(Bytes, 0, amount)
+                    Counter += 1024
 
-            If Counter < ProgressBar1.Maximum Then
-                Me.SetFormProperty(, Counter)
-            End If
-            Application.DoEvents()
-        End While
-        newFileStream.Close()
-        CreatedFileStream.Close()
+                    If Counter < ProgressBar1.Maximum Then
+                        Me.SetFormProperty(, Counter)
+                    End If
+                    Application.DoEvents()
+                End While
+                newFileStream.Close()
+                CreatedFileStream.Close()
+            End Using
+        End Using
 
         Me.SetFormProperty("Download Complete!", 0, 1)
 
