@@ -7,14 +7,14 @@ Public Class Form1
     ByVal lpDefault As String, ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As Integer, _
     ByVal lpFileName As String) As Integer
 
-    Private Function GetINI(ByVal Section As String, ByVal Key As String, Optional ByVal writeNulls As String = Nothing) As String
+    Private Function GetINI(ByVal Section As String, ByVal Key As String, Optional ByVal defaultValue As String = Nothing) As String
         Dim intCharCount As Integer
         Dim objResult As New System.Text.StringBuilder(256)
         intCharCount = GetPrivateProfileString(Section, Key, "", objResult, objResult.Capacity, Application.StartupPath & "\Text\someChatConfig.ini")
         If intCharCount > 0 Then
             GetINI = objResult.ToString.Substring(0, intCharCount)
         Else
-            GetINI = writeNulls
+            GetINI = defaultValue
         End If
     End Function
     Dim isUpdating As Boolean
