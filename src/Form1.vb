@@ -51,13 +51,14 @@ Public Class Form1
             Dim newVersion As Integer = myVersion
             For Each theLine As String In Split(Replace(theRequirements, vbCr, ""), vbLf)
                 Dim theParts() As String = Split(Trim(theLine), "|")
-                If UBound(theParts) = 1 AndAlso Val(theParts(0)) > myVersion Then
+                Dim theVersion As Double = Val(theParts(0))
+                If UBound(theParts) = 1 AndAlso theVersion > myVersion Then
                     If theParts(1).StartsWith("-") Then
                         Me.SetFormProperty(, , , Mid(theParts(1), 2))
                     Else
                         Me.SetFormProperty(, , , , theParts(1))
                     End If
-                    If Val(theParts(0)) > newVersion Then newVersion = Val(theParts(0))
+                    If theVersion > newVersion Then newVersion = theVersion
                 End If
             Next
 
